@@ -167,10 +167,10 @@ Partial Public Class mFrmH2242MT
         strArray(2) = mRow("HINBAN")
         Select Case gintRbnFlag1
             Case 1, 2
-                strArray(3) = mRow("SUB2")
-                ' In modes 1 and 2 there is only one sub key, so the fifth key slot takes this
-                ' fixed filler. It must equal the filler used when gdtbkyaku was filled.
-                strArray(4) = "zzzzzzzzzz"
+                ' In modes 1 and 2 there is only one sub key: the fourth key slot takes the fixed
+                ' filler and the fifth the name, as gdtbkyaku level 4 stores them.
+                strArray(3) = "zzzzzzzzzz"
+                strArray(4) = mRow("SUB2")
 
             Case 3, 4
                 strArray(3) = mRow("SUB1")
@@ -235,8 +235,8 @@ Partial Public Class mFrmH2242MT
         strArray(2) = mRow("HINBAN")
         Select Case gintRbnFlag1
             Case 1, 2
-                strArray(3) = mRow("SUB2")
-                strArray(4) = "zzzzzzzzzz"
+                strArray(3) = "zzzzzzzzzz"
+                strArray(4) = mRow("SUB2")
 
             Case 3, 4
                 strArray(3) = mRow("SUB1")
@@ -272,8 +272,8 @@ Partial Public Class mFrmH2242MT
         strArray(2) = mRow("HINBAN")
         Select Case gintRbnFlag1
             Case 1, 2
-                strArray(3) = mRow("SUB2")
-                strArray(4) = "zzzzzzzzzz"
+                strArray(3) = "zzzzzzzzzz"
+                strArray(4) = mRow("SUB2")
 
             Case 3, 4
                 strArray(3) = mRow("SUB1")

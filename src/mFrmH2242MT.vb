@@ -36,8 +36,8 @@ Partial Public Class mFrmH2242MT
     ' ＰＧ起動
     '------------------------------------------------------------------------------------------------
     Public Shared Sub Main()
-        ' This form is tiny and disabled. Its Shown handler does the work and then closes it,
-        ' which ends the program.
+        ' This form is tiny and stays enabled (Mono does not close a disabled form). Its Shown
+        ' handler does the work and then closes it, which ends the program.
         Application.Run(New mFrmH2242MT)
 
     End Sub
@@ -65,7 +65,6 @@ Partial Public Class mFrmH2242MT
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
         Me.ClientSize = New System.Drawing.Size(104, 19)
         Me.ControlBox = False
-        Me.Enabled = False
         Me.ForeColor = System.Drawing.Color.White
         Me.KeyPreview = True
         Me.MaximizeBox = False
@@ -109,6 +108,8 @@ Partial Public Class mFrmH2242MT
         gFrmMs_Get = Nothing
         gFrm集計明細 = Nothing
         gFrmプリント範囲 = Nothing
+        ' Closed from inside the condition screen's modal loop, Mono's Application.Run would not end.
+        Application.Exit()
     End Sub
 
     Private Sub mFrmH2242MT_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
