@@ -50,12 +50,13 @@ Namespace GrapeCity.ActiveReports.Document
             End Get
         End Property
 
-        ''' <summary>Draws the page on g, whose unit becomes the inch.</summary>
-        Public Sub Draw(ByVal g As Graphics)
-            g.PageUnit = GraphicsUnit.Inch
+        ''' <summary>Draws the page on g at sngDpi units an inch.</summary>
+        Public Sub Draw(ByVal g As Graphics, ByVal sngDpi As Single)
             For Each t In mlstText
-                Using fmt As New StringFormat With {.Alignment = t.Item4, .Trimming = StringTrimming.Character, .FormatFlags = StringFormatFlags.NoWrap}
-                    g.DrawString(t.Item1, t.Item3, Brushes.Black, t.Item2, fmt)
+                Dim rct As RectangleF = t.Item2
+                Using fmt As New StringFormat With {.Alignment = t.Item4, .Trimming = StringTrimming.Character, .FormatFlags = StringFormatFlags.NoWrap},
+                      fnt As New Font(t.Item3.FontFamily, t.Item3.SizeInPoints * sngDpi / 72, t.Item3.Style, GraphicsUnit.World)
+                    g.DrawString(t.Item1, fnt, Brushes.Black, New RectangleF(rct.X * sngDpi, rct.Y * sngDpi, rct.Width * sngDpi, rct.Height * sngDpi), fmt)
                 End Using
             Next
         End Sub
@@ -159,7 +160,8 @@ Namespace GrapeCity.ActiveReports
                 End If
             End With
             Dim subPage As PrintPageEventHandler = Sub(sender, e)
-                                                       doc.Pages(intPage).Draw(e.Graphics)
+                                                       e.Graphics.PageUnit = GraphicsUnit.Display
+                                                       doc.Pages(intPage).Draw(e.Graphics, 100)
                                                        intPage += 1
                                                        e.HasMorePages = intPage <= intLast
                                                    End Sub
@@ -207,7 +209,7 @@ Namespace GrapeCity.ActiveReports.Export.Pdf.Section
                         bmp.SetResolution(DPI, DPI)
                         Using g As Graphics = Graphics.FromImage(bmp)
                             g.Clear(Color.White)
-                            pg.Draw(g)
+                            pg.Draw(g, DPI)
                         End Using
                         bmp.Save(ms, ImageFormat.Png)
                         ms.Position = 0
@@ -362,8 +364,7 @@ Namespace GrapeCity.ActiveReports.Viewer.Win
 
             Protected Overrides Sub OnPaint(e As PaintEventArgs)
                 If mpg Is Nothing Then Exit Sub
-                e.Graphics.ScaleTransform(msngZoom * 96 / e.Graphics.DpiX, msngZoom * 96 / e.Graphics.DpiY)
-                mpg.Draw(e.Graphics)
+                mpg.Draw(e.Graphics, msngZoom * 96)
             End Sub
         End Class
 
