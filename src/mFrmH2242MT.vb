@@ -293,12 +293,12 @@ Partial Public Class mFrmH2242MT
             End If
         End With
         Dim wkMES As String = ""
-        ' The brand or supplier field counts as defined only when its flag is 1. Otherwise a
-        ' warning is shown, the print-range dialog is never opened, and the program ends at
-        ' Me.Close.
-        If gint_基本8Maker = 8 And gudt項目Data(8).mintFlag <> 1 Then
+        ' The brand or supplier field counts as defined unless its flag is 0 (1 From/To, 10 or 11
+        ' free selection). Otherwise a warning is shown, the print-range dialog is never opened,
+        ' and the program ends at Me.Close.
+        If gint_基本8Maker = 8 And gudt項目Data(8).mintFlag = 0 Then
             wkMES = "検索条件に [ ブランド ] がありません。" & vbCrLf
-        ElseIf gint_基本8Maker = 7 And gudt項目Data(7).mintFlag <> 1 Then
+        ElseIf gint_基本8Maker = 7 And gudt項目Data(7).mintFlag = 0 Then
             wkMES = "検索条件に [ 仕入先 ] がありません。" & vbCrLf
         End If
 

@@ -166,7 +166,7 @@ Namespace Frmプリント範囲
                     txtFrom.Text = "（自由選択）"
                     txtFrom.ReadOnly = True
                     intWidth = 110
-                    AddHandler txtFrom.DoubleClick, Sub() sub自由選択(i)
+                    AddHandler txtFrom.MouseDoubleClick, Sub() sub自由選択(i)
                 End If
                 txtFrom.SetBounds(.mintPosX, .mintPosY, intWidth, 20)
                 txtTo.SetBounds(.mintPosX + intWidth + 24, .mintPosY, intWidth, 20)
