@@ -277,6 +277,9 @@ Partial Public Class mFrmH2242MT
 
     Private Sub FrmH2242MT_Shown(sender As Object, e As EventArgs) Handles Me.Shown
 
+        ' Closed in Load (definition unreadable): Mono still raises Shown.
+        If Me.IsDisposed Then Exit Sub
+
         ' The brand field (item 8, GMAKER) is the default. Other-name 999/330 with VALUE1 equal to
         ' 1 switches to the supplier field (item 7, GSIIRE). A failed lookup keeps the brand.
         gint_基本8Maker = 8
