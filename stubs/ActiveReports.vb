@@ -54,9 +54,11 @@ Namespace GrapeCity.ActiveReports.Document
         Public Sub Draw(ByVal g As Graphics, ByVal sngDpi As Single)
             For Each t In mlstText
                 Dim rct As RectangleF = t.Item2
-                Using fmt As New StringFormat With {.Alignment = t.Item4, .Trimming = StringTrimming.Character, .FormatFlags = StringFormatFlags.NoWrap},
+                ' Anchored at a point (left, centre or right of the item): Mono clips rectangle layouts on printers.
+                Dim sngX As Single = rct.X + If(t.Item4 = StringAlignment.Near, 0, If(t.Item4 = StringAlignment.Center, rct.Width / 2, rct.Width))
+                Using fmt As New StringFormat With {.Alignment = t.Item4},
                       fnt As New Font(t.Item3.FontFamily, t.Item3.SizeInPoints * sngDpi / 72, t.Item3.Style, GraphicsUnit.World)
-                    g.DrawString(t.Item1, fnt, Brushes.Black, New RectangleF(rct.X * sngDpi, rct.Y * sngDpi, rct.Width * sngDpi, rct.Height * sngDpi), fmt)
+                    g.DrawString(t.Item1, fnt, Brushes.Black, sngX * sngDpi, rct.Y * sngDpi, fmt)
                 End Using
             Next
         End Sub
@@ -160,8 +162,9 @@ Namespace GrapeCity.ActiveReports
                 End If
             End With
             Dim subPage As PrintPageEventHandler = Sub(sender, e)
+                                                       ' Mono's printer graphics draw in points whatever unit they report.
                                                        e.Graphics.PageUnit = GraphicsUnit.Display
-                                                       doc.Pages(intPage).Draw(e.Graphics, 100)
+                                                       doc.Pages(intPage).Draw(e.Graphics, If(Type.GetType("Mono.Runtime") Is Nothing, 100, 72))
                                                        intPage += 1
                                                        e.HasMorePages = intPage <= intLast
                                                    End Sub
