@@ -86,20 +86,29 @@ Public Module TestHelper
                 Try
                     subReset()
                     Dim frmScreen As Frmプリント範囲.mFrmプリント範囲 = gFrmプリント範囲
-                    AddHandler frmScreen.Shown, Sub()
-                                                    blnShown = True
-                                                    frmScreen.BeginInvoke(New Action(Sub()
-                                                                                         Try
-                                                                                             subScreen(frmScreen)
-                                                                                         Catch ex As Exception
-                                                                                             exError = ex
-                                                                                             Application.Exit()
-                                                                                         End Try
-                                                                                     End Sub))
-                                                End Sub
+                    Dim blnRan As Boolean = False
+                    ' Ready once the program's own start handlers (added before the screen opened) have returned.
+                    AddHandler frmScreen.Shown, Sub() AddHandler frmScreen.Frmプリント範囲_Disp_New_Go, Sub() blnShown = True
+                    ' The steps start once the screen is up with no dialog of its start still open.
+                    Dim subStep As Action = Sub()
+                                                If blnRan Or Not blnShown OrElse fncDialogOpen() Then Exit Sub
+                                                blnRan = True
+                                                ' Outside the tick: Mono does not tick a timer again while its Tick runs.
+                                                frmScreen.BeginInvoke(New Action(Sub()
+                                                                                     Try
+                                                                                         subScreen(frmScreen)
+                                                                                     Catch ex As Exception
+                                                                                         exError = ex
+                                                                                         Application.Exit()
+                                                                                     End Try
+                                                                                 End Sub))
+                                            End Sub
                     Dim frmMain As New mFrmH2242MT
                     Using tmr As New System.Windows.Forms.Timer With {.Interval = 150}
-                        AddHandler tmr.Tick, Sub() subDialogs(fncDialog)
+                        AddHandler tmr.Tick, Sub()
+                                                 subDialogs(fncDialog)
+                                                 subStep()
+                                             End Sub
                         tmr.Start()
                         ' Application.Run on a test thread can miss the quit of the program that closed inside
                         ' the condition screen's loop, so the messages are pumped here until the form is gone.
@@ -118,6 +127,10 @@ Public Module TestHelper
         If Not t.Join(180000) Then Throw New TimeoutException("the program did not end")
         If exError IsNot Nothing Then Throw New Exception("run failed: " & exError.ToString(), exError)
         Return blnShown
+    End Function
+
+    Private Function fncDialogOpen() As Boolean
+        Return Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible And Not (TypeOf f Is mFrmH2242MT Or TypeOf f Is Frmプリント範囲.mFrmプリント範囲))
     End Function
 
     Private Sub subDialogs(ByVal fncDialog As Func(Of Form, Boolean))
