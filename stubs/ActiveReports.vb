@@ -186,7 +186,6 @@ Namespace GrapeCity.ActiveReports.Export.Pdf.Section
 
     <Flags>
     Public Enum PdfPermissions
-        None = 0
         AllowPrint = 1
         AllowModifyContents = 2
         AllowCopy = 4
@@ -235,8 +234,6 @@ End Namespace
 Namespace GrapeCity.Viewer.Common.Model
     Public Enum ViewType
         Normal
-        Multipage
-        Continuous
     End Enum
 End Namespace
 

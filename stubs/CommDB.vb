@@ -8,37 +8,37 @@ Namespace CommDB
 
     ''' <summary>The settings file INI\CommDB.xml, one text field a setting.</summary>
     Public Class cls初期設定
-        Public Xml会社 As String = "1"
-        Public Xml店舗 As String = "1"
-        Public Xml名称 As String = ""
-        Public Xml端末 As String = "1"
-        Public Xml端末名称 As String = ""
-        Public Xml担当者 As String = "00001"
-        Public Xml複数起動 As String = "0"
-        Public Xmlオラクル As String = "DB\H2242MT.db"
-        Public XmlCSV_READ_PATH As String = ""
-        Public XmlCSV_READ_PATHLast As String = ""
-        Public XmlCSV_READ_Last As String = "0"
-        Public XmlCSV_WRITE_PATH As String = ""
-        Public XmlCSV_WRITE_PATHLast As String = ""
-        Public XmlCSV_WRITE_Last As String = "1"
-        Public XmlEXCEL_PATH As String = ""
-        Public XmlPDF_PATH As String = ""
+        Public Xml会社 As String
+        Public Xml店舗 As String
+        Public Xml名称 As String
+        Public Xml端末 As String
+        Public Xml端末名称 As String
+        Public Xml担当者 As String
+        Public Xml複数起動 As String
+        Public Xmlオラクル As String = ""
+        Public XmlCSV_READ_PATH As String
+        Public XmlCSV_READ_PATHLast As String
+        Public XmlCSV_READ_Last As String
+        Public XmlCSV_WRITE_PATH As String
+        Public XmlCSV_WRITE_PATHLast As String
+        Public XmlCSV_WRITE_Last As String
+        Public XmlEXCEL_PATH As String
+        Public XmlPDF_PATH As String
         Public XmlLOG_PATH As String = "LOG"
-        Public XmlLOG As String = "1"
-        Public Xml端末Level As String = "0"
-        Public Xml担当Level As String = "0"
-        Public XmlメンテMode As String = "0"
-        Public Xml実行チェック As String = "False"
-        Public XmlSuperPassWord As String = "0"
-        Public XmlPrintNo As String = "0"
-        Public Xml検索 As String = "0"
-        Public Xml処理店舗 As String = "99999"
-        Public Xmlプリンター As String = ""
-        Public Xml週開始曜日 As String = "0"
-        Public Xml下代表示 As String = "0"
-        Public XmlTotalPage As String = "0"
-        Public Xml画面解像度 As String = "0"
+        Public XmlLOG As String
+        Public Xml端末Level As String
+        Public Xml担当Level As String
+        Public XmlメンテMode As String
+        Public Xml実行チェック As String
+        Public XmlSuperPassWord As String
+        Public XmlPrintNo As String
+        Public Xml検索 As String
+        Public Xml処理店舗 As String
+        Public Xmlプリンター As String
+        Public Xml週開始曜日 As String
+        Public Xml下代表示 As String
+        Public XmlTotalPage As String
+        Public Xml画面解像度 As String
     End Class
 
     Public Class clsCommDB

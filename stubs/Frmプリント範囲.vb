@@ -372,11 +372,7 @@ Namespace Frmプリント範囲
         End Sub
         Protected Overrides Sub sub選択設定(ByVal intCd() As Integer, ByVal blnSEL() As Boolean)
             mintTenpo_Max = intCd.Length
-            ReDim mudtTENPO_SET(mintTenpo_Max - 1)
-            For i As Integer = 0 To mintTenpo_Max - 1
-                mudtTENPO_SET(i).intCd = intCd(i)
-                mudtTENPO_SET(i).blnTSEL = blnSEL(i)
-            Next
+            mudtTENPO_SET = fncSET(intCd, blnSEL, Function(c, b) New udtTENPO_SET With {.intCd = c, .blnTSEL = b})
         End Sub
     End Class
 
@@ -389,11 +385,7 @@ Namespace Frmプリント範囲
         End Sub
         Protected Overrides Sub sub選択設定(ByVal intCd() As Integer, ByVal blnSEL() As Boolean)
             mintBumon_Max = intCd.Length
-            ReDim mudtBUMON_SET(mintBumon_Max - 1)
-            For i As Integer = 0 To mintBumon_Max - 1
-                mudtBUMON_SET(i).intCd = intCd(i)
-                mudtBUMON_SET(i).blnBSEL = blnSEL(i)
-            Next
+            mudtBUMON_SET = fncSET(intCd, blnSEL, Function(c, b) New udtBUMON_SET With {.intCd = c, .blnBSEL = b})
         End Sub
     End Class
 
@@ -406,7 +398,7 @@ Namespace Frmプリント範囲
         End Sub
         Protected Overrides Sub sub選択設定(ByVal intCd() As Integer, ByVal blnSEL() As Boolean)
             mintSiire_Max = intCd.Length
-            mudtSiire_SET = fncSEL_SET(intCd, blnSEL)
+            mudtSiire_SET = fncSET(intCd, blnSEL, Function(c, b) New udtSEL_SET With {.intCd = c, .blnSEL = b})
         End Sub
     End Class
 
@@ -419,7 +411,7 @@ Namespace Frmプリント範囲
         End Sub
         Protected Overrides Sub sub選択設定(ByVal intCd() As Integer, ByVal blnSEL() As Boolean)
             mintmaker_Max = intCd.Length
-            mudtmaker_SET = fncSEL_SET(intCd, blnSEL)
+            mudtmaker_SET = fncSET(intCd, blnSEL, Function(c, b) New udtSEL_SET With {.intCd = c, .blnSEL = b})
         End Sub
     End Class
 
@@ -432,18 +424,14 @@ Namespace Frmプリント範囲
         End Sub
         Protected Overrides Sub sub選択設定(ByVal intCd() As Integer, ByVal blnSEL() As Boolean)
             mintKisetu_Max = intCd.Length
-            mudtKISETU_SET = fncSEL_SET(intCd, blnSEL)
+            mudtKISETU_SET = fncSET(intCd, blnSEL, Function(c, b) New udtSEL_SET With {.intCd = c, .blnSEL = b})
         End Sub
     End Class
 
     Public Module mod自由選択
-        Friend Function fncSEL_SET(ByVal intCd() As Integer, ByVal blnSEL() As Boolean) As udtSEL_SET()
-            Dim udt(intCd.Length - 1) As udtSEL_SET
-            For i As Integer = 0 To intCd.Length - 1
-                udt(i).intCd = intCd(i)
-                udt(i).blnSEL = blnSEL(i)
-            Next
-            Return udt
+        ''' <summary>One entry a code of the list, with its tick.</summary>
+        Friend Function fncSET(Of T)(ByVal intCd() As Integer, ByVal blnSEL() As Boolean, ByVal fnc As Func(Of Integer, Boolean, T)) As T()
+            Return intCd.Select(Function(c, i) fnc(c, blnSEL(i))).ToArray
         End Function
     End Module
 
