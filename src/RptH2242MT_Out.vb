@@ -27,7 +27,6 @@ Public Class RptH2242MT_Out
         Detail.Height = 0.17F
         mtxtTitle = fnc項目(PageHeader, 3.0F, 0, 4.9F, 0.3F, StringAlignment.Center)
         mtxtTitle.Font = New Font(FontFamily.GenericSansSerif, 14, FontStyle.Bold)
-        mtxtTitle.Height = 0.3F
         mtxtPeriod = fnc項目(PageHeader, 0, 0.35F, 5.0F, 0.3F, StringAlignment.Near)
         mtxtPGM = fnc項目(PageHeader, 8.4F, 0, 2.45F, 0.3F, StringAlignment.Far)
         mtxtDate = fnc項目(PageHeader, 8.4F, 0.18F, 2.45F, 0.3F, StringAlignment.Far)
