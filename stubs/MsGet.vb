@@ -79,7 +79,6 @@ Namespace MsGet
         Public mintKAISYA As Integer
         Public mintMAIN As Integer
         Public mlngSUB As Long
-        Public mstrNM As String
         Public mdecVALUE1 As Decimal
     End Structure
 
@@ -91,9 +90,8 @@ Namespace MsGet
         ''' <summary>The other-name of mudtSNAME(0)'s company, MAIN and SUB; False when there is none.</summary>
         Public Function fncその他名_get() As Boolean
             With mudtSNAME(0)
-                Dim dtb As DataTable = fncSQL_Table(mcnnMate, "SELECT NM, VALUE1 FROM SNAME WHERE KAISYA = @p0 AND MAIN = @p1 AND SUB = @p2", .mintKAISYA, .mintMAIN, .mlngSUB)
+                Dim dtb As DataTable = fncSQL_Table(mcnnMate, "SELECT VALUE1 FROM SNAME WHERE KAISYA = @p0 AND MAIN = @p1 AND SUB = @p2", .mintKAISYA, .mintMAIN, .mlngSUB)
                 If dtb.Rows.Count = 0 Then Return False
-                .mstrNM = CStr(dtb.Rows(0)("NM"))
                 .mdecVALUE1 = CDec(dtb.Rows(0)("VALUE1"))
             End With
             Return True
