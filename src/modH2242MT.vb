@@ -143,7 +143,11 @@ Module modH2242MT
         Return gFrmMs_Get.fncメーカー名_get(gintIni会社, intMaker)
     End Function
 
+    ''' <summary>The 品番's name under its brand, or under its supplier when other-name 999/330 switched the column to suppliers.</summary>
     Public Function gFnc品番名称取得(ByVal intMaker As Integer, ByVal strHinban As String) As String
+        If gint_基本8Maker = 7 Then
+            Return gFrmMs_Get.fnc仕入先品番名_get(gintIni会社, intMaker, strHinban)
+        End If
         Return gFrmMs_Get.fnc品番名_get(gintIni会社, intMaker, strHinban)
     End Function
 

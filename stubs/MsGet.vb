@@ -46,7 +46,16 @@ Namespace MsGet
         End Function
 
         Public Function fnc品番名_get(ByVal intKaisya As Integer, ByVal intMaker As Integer, ByVal strHinban As String) As String
-            Dim obj As Object = fncSQL_Scalar(mcnnMate, "SELECT NAME FROM HINBAN WHERE KAISYA = @p0 AND MAKER = @p1 AND HINBAN = @p2", intKaisya, intMaker, strHinban)
+            Return fnc品番名(intKaisya, "MAKER", intMaker, strHinban)
+        End Function
+
+        Public Function fnc仕入先品番名_get(ByVal intKaisya As Integer, ByVal intSiire As Integer, ByVal strHinban As String) As String
+            Return fnc品番名(intKaisya, "SIIRE", intSiire, strHinban)
+        End Function
+
+        ''' <summary>NAME of the 品番 under the brand or supplier code in column strKey, "" when there is none.</summary>
+        Private Function fnc品番名(ByVal intKaisya As Integer, ByVal strKey As String, ByVal intCd As Integer, ByVal strHinban As String) As String
+            Dim obj As Object = fncSQL_Scalar(mcnnMate, "SELECT NAME FROM HINBAN WHERE KAISYA = @p0 AND " & strKey & " = @p1 AND HINBAN = @p2", intKaisya, intCd, strHinban)
             Return If(obj Is Nothing, "", CStr(obj))
         End Function
     End Class

@@ -127,6 +127,18 @@ Public Class CsvTests
         Assert.False(File.Exists(strCSV))
     End Sub
 
+    ''' <summary>Other-name 999/330 VALUE1 = 1: the rows grouped by supplier, with the 品番 names found under the supplier.</summary>
+    <Fact>
+    Public Sub SupplierSwitch_GroupsBySupplierWithItemNames()
+        subPrepare("UPDATE SNAME SET VALUE1 = 1 WHERE MAIN = 999 AND SUB = 330;")
+        fncRun(Sub(frm) subKey(frm, 1))
+        subDefEdit(Function(s) s.Replace("仕入先*:     ,0000,", "仕入先*:     ,0001,"))
+        fncF8(Nothing)
+        Dim strLine() As String = fncCSV(strCSV)
+        Assert.Contains(strLine, Function(s) s.StartsWith("1,本店,501,東京商事,A-001,ワンピース,1,ホワイト,2,M,3,"))
+        Assert.Contains(strLine, Function(s) s.StartsWith("2,駅前店,502,大阪繊維,B-001,ジャケット,"))
+    End Sub
+
     ''' <summary>Filters: store From/To, brand with ToTxtFlag 0 (From alone), a fixed processing store.</summary>
     <Theory>
     <InlineData("店舗", "2", "2", 1, 99999, 0, "2")>

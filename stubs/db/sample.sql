@@ -3,7 +3,7 @@ INSERT INTO TENPO VALUES (1,1,'本店'),(1,2,'駅前店'),(1,3,'郊外店');
 INSERT INTO BUMON VALUES (1,10,'婦人服'),(1,20,'紳士服');
 INSERT INTO SIIRE VALUES (1,501,'東京商事'),(1,502,'大阪繊維');
 INSERT INTO MAKER VALUES (1,100,'ブランドＡ'),(1,200,'ブランドＢ');
-INSERT INTO HINBAN VALUES (1,100,'A-001','ワンピース'),(1,100,'A-002','ブラウス'),(1,200,'B-001','ジャケット');
+INSERT INTO HINBAN VALUES (1,100,501,'A-001','ワンピース'),(1,100,501,'A-002','ブラウス'),(1,200,502,'B-001','ジャケット');
 INSERT INTO SNAME VALUES
  (1,3,1,'春夏',0),(1,3,2,'秋冬',0),
  (1,6,1,'S',0),(1,6,2,'M',0),(1,6,3,'L',0),
