@@ -571,9 +571,9 @@ Partial Public Class mFrmH2242MT
             .subGroup_new()
 
             ' Level 4 adds a fourth group to company, maker and model. Model modes 1 and 3 use 27
-            ' or 32, and item modes 2 and 4 use 28 or 33. gintCS_Type values 1 and 3 pick the same
-            ' entry, as do 2 and 4. If gintRbnFlag1 is outside 1 to 4, this pass runs with only
-            ' the reset grouping.
+            ' or 32, and item modes 2 and 4 use 28 or 33. For colour, gintCS_Type values 1 and 3
+            ' pick the same entry, as do 2 and 4; for size, 1 and 2 do, as do 3 and 4. If
+            ' gintRbnFlag1 is outside 1 to 4, this pass runs with only the reset grouping.
             Select Case gintRbnFlag1
                 Case 1  'モデル
                     '全社
@@ -610,10 +610,10 @@ Partial Public Class mFrmH2242MT
                         Case 1
                             .gPara基本(28).intGroup = 3
                         Case 2
-                            .gPara基本(33).intGroup = 3
+                            .gPara基本(28).intGroup = 3
 
                         Case 3
-                            .gPara基本(28).intGroup = 3
+                            .gPara基本(33).intGroup = 3
                         Case 4
                             .gPara基本(33).intGroup = 3
 
@@ -655,10 +655,10 @@ Partial Public Class mFrmH2242MT
                         Case 1
                             .gPara基本(28).intGroup = 3
                         Case 2
-                            .gPara基本(33).intGroup = 3
+                            .gPara基本(28).intGroup = 3
 
                         Case 3
-                            .gPara基本(28).intGroup = 3
+                            .gPara基本(33).intGroup = 3
                         Case 4
                             .gPara基本(33).intGroup = 3
 

@@ -77,9 +77,9 @@ Partial Public Class mFrmH2242MT
                             Case 1
                                 gItemData.strSUB2 = gFncSNAME_Nm_Get(6, dROW("GSIZE"))
                             Case 2
-                                gItemData.strSUB2 = dROW("GSIZENM")
-                            Case 3
                                 gItemData.strSUB2 = gFncSNAME_Nm_Get(6, dROW("GSIZE"))
+                            Case 3
+                                gItemData.strSUB2 = dROW("GSIZENM")
                             Case 4
                                 gItemData.strSUB2 = dROW("GSIZENM")
                         End Select

@@ -49,8 +49,11 @@ Public Class CsvTests
     <InlineData(2, "2,M,", 4, 3)>
     <InlineData(3, "1,ホワイト,2,M,", 3, 2)>
     <InlineData(4, "2,M,1,ホワイト,", 3, 2)>
-    Public Sub DetailModes_GiveTheirColumnsAndCustomers(ByVal intMode As Integer, ByVal strKey As String, ByVal intKosu As Integer, ByVal intKyaku As Integer)
-        subPrepare()
+    <InlineData(2, "M寸,", 4, 3, "UPDATE SNAME SET VALUE1 = 1 WHERE MAIN = 999 AND SUB = 50;")>
+    <InlineData(2, "2,M,", 4, 3, "UPDATE SNAME SET VALUE1 = 1 WHERE MAIN = 999 AND SUB = 49;")>
+    Public Sub DetailModes_GiveTheirColumnsAndCustomers(ByVal intMode As Integer, ByVal strKey As String, ByVal intKosu As Integer, ByVal intKyaku As Integer, Optional ByVal strSQL As String = "")
+        ' The sales lines' size name differs from the size master's, so each size type must key its customers alike.
+        subPrepare(strSQL & "UPDATE URIAGE SET SIZENM = 'M寸' WHERE SIZE = 2;")
         fncF8(Sub(frm) CType(frm.Controls.OfType(Of GroupBox).Single(Function(g) g.Text = "詳細項目").Controls(intMode - 1), RadioButton).Checked = True)
         Dim strItem() As String = fncLine("1,本店,100,ブランドＡ,A-001,ワンピース," & strKey)
         Dim intFigure As Integer = 6 + strKey.Split(","c).Length - 1
