@@ -356,6 +356,7 @@ Partial Public Class mFrmH2242MT
                     ' for PDF.
                     gintPrintType = 1
                     frmFrmRptPrint.ShowDialog()
+                    frmFrmRptPrint.Dispose()
                     frmFrmRptPrint = Nothing
 
                 Case 6 'F11：印刷
@@ -377,6 +378,7 @@ Partial Public Class mFrmH2242MT
                     gFrmプリント範囲.CntFP.Refresh()
 
                     frmFrmRptPrint.ShowDialog()
+                    frmFrmRptPrint.Dispose()
                     frmFrmRptPrint = Nothing
 
                     With gobjCommDB
@@ -407,6 +409,7 @@ Partial Public Class mFrmH2242MT
                                 gintPrintType = 3
 
                                 frmFrmRptPrint.ShowDialog()
+                                frmFrmRptPrint.Dispose()
                                 frmFrmRptPrint = Nothing
 
                             End If

@@ -12,8 +12,8 @@ Public Class mFrmRptPrint
     Private WithEvents btn2 As New ToolStripButton("F9 印刷")
 
     ''' <summary>
-    ''' Invalidated fires on every repaint request, so the position, size and zoom are applied again
-    ''' each time, not just once.
+    ''' Invalidated fires on every repaint request, so the handler removes itself after the first: the
+    ''' position, size and zoom are applied once, and a later Refresh keeps what the user changed.
     ''' </summary>
     Private Sub mFrmRptPrint_Invalidated(sender As Object, e As System.Windows.Forms.InvalidateEventArgs) Handles Me.Invalidated
         With gobj画面
@@ -35,6 +35,7 @@ Public Class mFrmRptPrint
             Viewer1.ReportViewer.Zoom = Convert.ToSingle(gobj画面.PdecZoom)
 
         End With
+        RemoveHandler Me.Invalidated, AddressOf mFrmRptPrint_Invalidated
     End Sub
 
     Private Sub mFrmRptPrint_get_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
