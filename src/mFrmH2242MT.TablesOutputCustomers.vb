@@ -308,7 +308,7 @@ Partial Public Class mFrmH2242MT
         '17: 個別設定()   18：fn
         '***************************************************************************************
         Dim frmFrmRptPrint As New mFrmRptPrint        'プレビュー
-        Dim Frmtxtmaker As Frmtxtmaker_設定           'プレビュー
+        Dim Frm設定 As FrmH2242MT_設定                '設定
         Dim intRetCode As Integer                  'リターンコード
 
         With gFrmプリント範囲
@@ -334,9 +334,9 @@ Partial Public Class mFrmH2242MT
             Select Case e
                 Case 17 'F6:申し送り
                     ''''グレー部分に飛ぶ
-                    Frmtxtmaker = New Frmtxtmaker_設定()
-                    Frmtxtmaker.ShowDialog()
-                    Frmtxtmaker = Nothing
+                    Frm設定 = New FrmH2242MT_設定()
+                    Frm設定.ShowDialog()
+                    Frm設定 = Nothing
                     ''''新設ここまで
 
                     .CntFP.cntsubFP_Disp(1)

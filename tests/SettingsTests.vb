@@ -22,7 +22,7 @@ Public Class SettingsTests
                        CType(dlg.AcceptButton, Button).PerformClick()
                        Return True
                    End If
-                   Dim frmSet As Frmtxtmaker_設定 = TryCast(dlg, Frmtxtmaker_設定)
+                   Dim frmSet As FrmH2242MT_設定 = TryCast(dlg, FrmH2242MT_設定)
                    If frmSet Is Nothing OrElse Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible And (TypeOf f Is CommDB.FrmPassWord Or f.GetType().Name = "MessageBoxForm")) Then Return False
                    blnOpened = True
                    strTitle = frmSet.CntHP.mcntHP_NAME(0)

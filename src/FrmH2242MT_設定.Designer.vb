@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class Frmtxtmaker_設定
+Partial Class FrmH2242MT_設定
     Inherits System.Windows.Forms.Form
 
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。
@@ -37,7 +37,7 @@ Partial Class Frmtxtmaker_設定
         Me.CntHP.Size = New System.Drawing.Size(800, 80)
         Me.CntHP.TabIndex = 1
         '
-        'Frmtxtmaker_設定
+        'FrmH2242MT_設定
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font

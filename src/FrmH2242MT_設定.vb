@@ -1,4 +1,4 @@
-Public Class Frmtxtmaker_設定
+Public Class FrmH2242MT_設定
 
 
     ''' <summary>
