@@ -17,8 +17,6 @@ Partial Public Class mFrmH2242MT
             '初期化
             .gintDataTableNo = 1        'データをtbl売上欄外すべてから取得
 
-            Dim intLOOP As Integer
-
             .gintBaraType = 0           '数量は１（バラ）入数換算
 
             .gblnFrmDisp = True

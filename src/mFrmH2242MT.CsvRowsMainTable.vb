@@ -5,16 +5,8 @@ Partial Public Class mFrmH2242MT
     'CSV明細データ出力処理
     '=========================================
     Private Function fncCSV_Write_Item() As Boolean
-        Dim intCol_Cnt As Integer
-        Dim DataKbn As Integer
         Dim IntRecCnt As Integer
-        Dim strArray(0) As Object
-        Dim strArray2(0) As Object
-        Dim strArray4(0) As Object
-        Dim strItemArray(3) As Object
-        Dim strArray5(0) As Object
 
-        intCol_Cnt = gdtbMain.Columns.Count
         IntRecCnt = 0
 
         ' The progress maximum counts every row, including rows skipped as NOPRINT. The counter is
@@ -117,8 +109,6 @@ Partial Public Class mFrmH2242MT
     '=========================================
     Private Function FncCSV_Write(ByVal strData As String) As Boolean
 
-        Dim intRecCnt As Integer
-
         FncCSV_Write = True
 
         'CSV出力ロジック
@@ -142,26 +132,20 @@ Partial Public Class mFrmH2242MT
     ''' </summary>
     Public Sub subMain_To_CSVﾃﾞｰﾀ設定()
 
-        Dim dblSUM_KYAKU_SU As Decimal
-        Dim dblSUM_ZENKYAKU_SU As Decimal
-        Dim dblGOUKEI_SU As Decimal
+        Dim decSUM_KYAKU_SU As Decimal
+        Dim decGOUKEI_SU As Decimal
 
 
         Dim strArray(4) As Object
         Dim strArray2(0) As Object
 
         Dim TenpoRow As DataRow
-        Dim TenpoTotalRow As DataRow
-
-        Dim curPTANKA As Decimal
-        Dim curPKINGAKU As Decimal
-        Dim curPZENHI As Decimal
 
         'CSV出力項目制御
         '元帳数  --------------------------------
         mstrData = mstrData & mRow("D_KOSU").ToString & ","
         '店平均  --------------------------------
-        dblGOUKEI_SU = 0
+        decGOUKEI_SU = 0
         strArray(0) = mRow("TENPO")
         strArray(1) = mRow("MAKER")
         strArray(2) = mRow("HINBAN")
@@ -181,29 +165,24 @@ Partial Public Class mFrmH2242MT
         TenpoRow = gdtbkyaku.Rows.Find(strArray)
         If TenpoRow Is Nothing Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            dblGOUKEI_SU = 0
+            decGOUKEI_SU = 0
         Else
             If CDec(mRow("D_KOSU")) = 0 Or CDec(TenpoRow("D_KYAKU")) = 0 Then
                 mstrData = mstrData & Format(0, "#######0.0") & ","
-                dblGOUKEI_SU = 0
+                decGOUKEI_SU = 0
             Else
-                Dim dblKekka As Decimal
+                Dim decKekka As Decimal
                 Dim decTenpoHeikin As Decimal
                 Dim decTenpoHeikin1 As Decimal
-                Dim StrTenpoHeikin As String
-                dblKekka = 0
-                decTenpoHeikin = 0
-                decTenpoHeikin1 = 0
                 ' Units per customer, truncated (not rounded) to one decimal place. Example: 17 /
                 ' 4 = 4.25, times 10 is 42.5, Fix gives 42, divided by 10 gives 4.2.
-                dblKekka = CDec(CDec(mRow("D_KOSU")) / CDec(TenpoRow("D_KYAKU"))) * 10
-                decTenpoHeikin = Fix(dblKekka)
+                decKekka = CDec(mRow("D_KOSU")) / CDec(TenpoRow("D_KYAKU")) * 10
+                decTenpoHeikin = Fix(decKekka)
                 decTenpoHeikin1 = decTenpoHeikin / 10
-                StrTenpoHeikin = Format(decTenpoHeikin1, "#######0.0")
-                mstrData = mstrData & StrTenpoHeikin & ","
+                mstrData = mstrData & Format(decTenpoHeikin1, "#######0.0") & ","
                 ' Keeps the truncated average for the 個数単位 構成比 column below, so this block must
                 ' run before it.
-                dblGOUKEI_SU = decTenpoHeikin1
+                decGOUKEI_SU = decTenpoHeikin1
             End If
 
         End If
@@ -220,14 +199,14 @@ Partial Public Class mFrmH2242MT
                 mstrData = mstrData & Format(0, "###0.00") & ","
             Else
                 ' Share of the store total as a percentage. Example: 30 / 120 * 100 = 25.00.
-                mstrData = mstrData & Format(CDec(CDec(mRow("D_KOSU")) / CDec(TenpoRow("D_KOSU"))) * 100, "###0.00") & ","
+                mstrData = mstrData & Format(CDec(mRow("D_KOSU")) / CDec(TenpoRow("D_KOSU")) * 100, "###0.00") & ","
             End If
         End If
         '点数前年比----------
         If CDec(mRow("D_KOSU")) = 0 Or CDec(mRow("ZD_KOSU")) = 0 Then
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            mstrData = mstrData & Format(CDec(CDec(mRow("D_KOSU")) / CDec(mRow("ZD_KOSU"))) * 100, "###0.00") & ","
+            mstrData = mstrData & Format(CDec(mRow("D_KOSU")) / CDec(mRow("ZD_KOSU")) * 100, "###0.00") & ","
         End If
         '客数  --------------------------------
         strArray(0) = mRow("TENPO")
@@ -246,13 +225,11 @@ Partial Public Class mFrmH2242MT
 
         If TenpoRow Is Nothing Then
             mstrData = mstrData & "0" & ","
-            dblSUM_KYAKU_SU = 0
-            dblSUM_ZENKYAKU_SU = 0
+            decSUM_KYAKU_SU = 0
         Else
             mstrData = mstrData & CStr(CDec(TenpoRow("D_KYAKU"))) & ","
             ' Saved for the 客数単位 column below, which needs this block to run first.
-            dblSUM_KYAKU_SU = CDec(TenpoRow("D_KYAKU"))
-            dblSUM_ZENKYAKU_SU = CDec(TenpoRow("ZD_KYAKU"))
+            decSUM_KYAKU_SU = CDec(TenpoRow("D_KYAKU"))
         End If
         '客数単位（単位・平均）----------
         strArray2(0) = mRow("TENPO")
@@ -260,10 +237,10 @@ Partial Public Class mFrmH2242MT
         If TenpoRow Is Nothing Then
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            If dblSUM_KYAKU_SU = 0 Or CDec(TenpoRow("D_KYAKU")) = 0 Then
+            If decSUM_KYAKU_SU = 0 Or CDec(TenpoRow("D_KYAKU")) = 0 Then
                 mstrData = mstrData & Format(0, "###0.00") & ","
             Else
-                mstrData = mstrData & Format(CDec(dblSUM_KYAKU_SU / CDec(TenpoRow("D_KYAKU"))) * 100, "###0.00") & ","
+                mstrData = mstrData & Format(decSUM_KYAKU_SU / CDec(TenpoRow("D_KYAKU")) * 100, "###0.00") & ","
             End If
         End If
         '客数単位（前年比）----------
@@ -287,7 +264,7 @@ Partial Public Class mFrmH2242MT
             If CDec(TenpoRow("D_KYAKU")) = 0 Or CDec(TenpoRow("ZD_KYAKU")) = 0 Then
                 mstrData = mstrData & Format(0, "###0.00") & ","
             Else
-                mstrData = mstrData & Format(CDec(CDec(TenpoRow("D_KYAKU")) / CDec(TenpoRow("ZD_KYAKU"))) * 100, "###0.00") & ","
+                mstrData = mstrData & Format(CDec(TenpoRow("D_KYAKU")) / CDec(TenpoRow("ZD_KYAKU")) * 100, "###0.00") & ","
             End If
 
         End If
@@ -302,11 +279,11 @@ Partial Public Class mFrmH2242MT
             mstrData = mstrData & Format(CDec(mRow("D_URKEI")) / CDec(mRow("D_KOSU")), "0") & ","
         End If
         '個数単位(単位・構成比) --------
-        If CDec(mRow("D_URKEI")) = 0 Or CDec(dblGOUKEI_SU) = 0 Then
+        If CDec(mRow("D_URKEI")) = 0 Or decGOUKEI_SU = 0 Then
             mstrData = mstrData & "0" & ","
         Else
             ' Fix truncates. Example: 100 / 4.2 = 23.8, which is written as 23.
-            mstrData = mstrData & Fix(CDec(mRow("D_URKEI")) / dblGOUKEI_SU) & ","
+            mstrData = mstrData & Fix(CDec(mRow("D_URKEI")) / decGOUKEI_SU) & ","
         End If
         '個数単位(単位・前年比) --------
         strArray2(0) = mRow("TENPO")
@@ -317,7 +294,7 @@ Partial Public Class mFrmH2242MT
             If CDec(mRow("D_URKEI")) = 0 Or CDec(TenpoRow("D_URKEI")) = 0 Then
                 mstrData = mstrData & Format(0, "###0.00") & ","
             Else
-                mstrData = mstrData & Format(CDec(CDec(mRow("D_URKEI")) / CDec(TenpoRow("D_URKEI"))) * 100, "###0.00") & ","
+                mstrData = mstrData & Format(CDec(mRow("D_URKEI")) / CDec(TenpoRow("D_URKEI")) * 100, "###0.00") & ","
             End If
         End If
         '値引点数  --------------------------------
@@ -326,14 +303,14 @@ Partial Public Class mFrmH2242MT
         If CDec(mRow("D_URKEI")) = 0 Or CDec(mRow("ZD_URKEI")) = 0 Then
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            mstrData = mstrData & Format(CDec(CDec(mRow("D_URKEI")) / CDec(mRow("ZD_URKEI"))) * 100, "###0.00") & ","
+            mstrData = mstrData & Format(CDec(mRow("D_URKEI")) / CDec(mRow("ZD_URKEI")) * 100, "###0.00") & ","
         End If
         '粗利額(前年対比)
         mstrData = mstrData & mRow("D_SORI").ToString & ","
         If CDec(mRow("D_SORI")) = 0 Or CDec(mRow("D_URKEI")) = 0 Then
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            mstrData = mstrData & Format(CDec(CDec(mRow("D_SORI")) / CDec(mRow("D_URKEI"))) * 100, "###0.00") & ","
+            mstrData = mstrData & Format(CDec(mRow("D_SORI")) / CDec(mRow("D_URKEI")) * 100, "###0.00") & ","
         End If
 
         '粗利額(構成比)----
@@ -345,14 +322,14 @@ Partial Public Class mFrmH2242MT
             If (CDec(mRow("D_SORI")) = 0 Or CDec(TenpoRow("D_SORI")) = 0) Then
                 mstrData = mstrData & Format(0, "###0.00") & ","
             Else
-                mstrData = mstrData & Format(CDec(CDec(mRow("D_SORI")) / CDec(TenpoRow("D_SORI"))) * 100, "###0.00") & ","
+                mstrData = mstrData & Format(CDec(mRow("D_SORI")) / CDec(TenpoRow("D_SORI")) * 100, "###0.00") & ","
             End If
         End If
         '粗利額(前年比)
         If CDec(mRow("D_SORI")) = 0 Or CDec(mRow("ZD_SORI")) = 0 Then
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            mstrData = mstrData & Format(CDec(CDec(mRow("D_SORI")) / CDec(mRow("ZD_SORI"))) * 100, "###0.00") & ","
+            mstrData = mstrData & Format(CDec(mRow("D_SORI")) / CDec(mRow("ZD_SORI")) * 100, "###0.00") & ","
         End If
 
     End Sub
@@ -365,24 +342,20 @@ Partial Public Class mFrmH2242MT
 
         Dim Cnt As Integer
         Dim intRecCnt As Integer
-        Dim FORM As Frm集計明細.mFrm集計明細
-        Dim intCOLOR As Integer
-        Dim intSIZE As Integer
-        FORM = gFrm集計明細
         Select Case Type
             Case 1
 
-                intRecCnt = FORM.gudtOutTable_1.Rows.Count
+                intRecCnt = gFrm集計明細.gudtOutTable_1.Rows.Count
 
                 For Cnt = 0 To intRecCnt - 1 Step 1
-                    Call subRowData_Syori(1, FORM.gudtOutTable_1.Rows(Cnt))
+                    Call subRowData_Syori(1, gFrm集計明細.gudtOutTable_1.Rows(Cnt))
                 Next
 
             Case 2
-                intRecCnt = FORM.gudtOutTable_1.Rows.Count
+                intRecCnt = gFrm集計明細.gudtOutTable_1.Rows.Count
 
                 For Cnt = 0 To intRecCnt - 1 Step 1
-                    Call subRowData_Syori(2, FORM.gudtOutTable_1.Rows(Cnt))
+                    Call subRowData_Syori(2, gFrm集計明細.gudtOutTable_1.Rows(Cnt))
                 Next
         End Select
 
@@ -517,7 +490,6 @@ Partial Public Class mFrmH2242MT
     ''' </summary>
     Private Sub subMain_Insert(ByVal intType As Integer)
 
-        Dim intBaikaTani As Integer
         Dim dROW As DataRow
 
         dROW = gdtbMain.NewRow()

@@ -15,7 +15,7 @@ Partial Public Class mFrmH2242MT
         ' non-numeric number field throws on CInt.
         With gudtラジオボックス項目Data(intI)
             .mintFlag = CInt(strData(1)) 'Flag
-            .mstrGbxNm = CStr(strData(2)) 'GroupBox名
+            .mstrGbxNm = strData(2) 'GroupBox名
 
             .mintLocationX = CInt(strData(3))
             .mintLocationY = CInt(strData(4))
@@ -93,7 +93,7 @@ Partial Public Class mFrmH2242MT
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
 
         With gudt項目Data(intI)
-            .mstrName = CStr(strData(1)) '項目名称
+            .mstrName = strData(1) '項目名称
             .mintFlag = CInt(strData(2)) '使用可否フラグ
             .mintKey = CInt(strData(3)) 'キー項目flg
             .mintPosX = CInt(strData(4)) 'POS_X
@@ -105,7 +105,7 @@ Partial Public Class mFrmH2242MT
 
             '入力域 更新対象フラグ
             .mintNoteFlag = CInt(strData(10))
-            .mstrNoteContents = CStr(strData(11))
+            .mstrNoteContents = strData(11)
             ' The text flag is read only for usable items; any other flag value forces it to 0 and
             ' ignores field 12.
             If .mintFlag = 1 Then '使用可否フラグ for Text
@@ -116,8 +116,8 @@ Partial Public Class mFrmH2242MT
 
             ' Modify 2018/03/29 品単
             If intI = 16 Then  ' 品単コード
-                .mstrInitFrom = CStr(strData(13)) '初期値From
-                .mstrInitTo = Trim(CStr(strData(14))) '初期値To
+                .mstrInitFrom = strData(13) '初期値From
+                .mstrInitTo = Trim(strData(14)) '初期値To
             Else
                 .mlngInitFrom = CLng(strData(13)) '初期値From
                 .mlngInitTo = CLng(strData(14)) '初期値To
@@ -126,8 +126,8 @@ Partial Public Class mFrmH2242MT
             .mintNnsMaxByte = CInt(strData(15)) '入力桁数
             .mintCopyFlag = CInt(strData(16)) '次レコードコピーフラグ
 
-            .mstrMemo1 = CStr(strData(17)) 'Memo01
-            .mstrMemo2 = CStr(strData(18)) 'Memo02
+            .mstrMemo1 = strData(17) 'Memo01
+            .mstrMemo2 = strData(18) 'Memo02
 
         End With
 

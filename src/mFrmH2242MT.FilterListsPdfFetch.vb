@@ -396,8 +396,8 @@ Partial Public Class mFrmH2242MT
             gobj日付管理.mint締日 = gint締日
 
             ' Both ends get the From text, so every range below is derived from one base date.
-            gobj日付管理.mintStartDate = Replace(CType(.txt日付From, TextBox).Text, "/", "")
-            gobj日付管理.mintEndDate = Replace(CType(.txt日付From, TextBox).Text, "/", "")
+            gobj日付管理.mintStartDate = Replace(.txt日付From.Text, "/", "")
+            gobj日付管理.mintEndDate = Replace(.txt日付From.Text, "/", "")
 
             gobj日付管理.Fnc日付範囲取得()
 
@@ -411,8 +411,8 @@ Partial Public Class mFrmH2242MT
                 ' Case 1 is that single day and case 6 the typed From to To. Cases 2 to 5 take the
                 ' ranges gobj日付管理 worked out from the base date.
                 Case 1
-                    long開始日付 = Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "")
-                    long終了日付 = Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "")
+                    long開始日付 = Replace(gFrmプリント範囲.txt日付From.Text, "/", "")
+                    long終了日付 = Replace(gFrmプリント範囲.txt日付From.Text, "/", "")
                 Case 2
                     long開始日付 = gobj日付管理.mintStart週日付
                     long終了日付 = gobj日付管理.mintEnd週日付
@@ -426,8 +426,8 @@ Partial Public Class mFrmH2242MT
                     long開始日付 = gobj日付管理.mintStart年日付
                     long終了日付 = gobj日付管理.mintEnd年日付
                 Case 6
-                    long開始日付 = Replace(CType(gFrmプリント範囲.txt日付From, TextBox).Text, "/", "")
-                    long終了日付 = Replace(CType(gFrmプリント範囲.txt日付To, TextBox).Text, "/", "")
+                    long開始日付 = Replace(gFrmプリント範囲.txt日付From.Text, "/", "")
+                    long終了日付 = Replace(gFrmプリント範囲.txt日付To.Text, "/", "")
             End Select
 
             sub集計明細_共通項目作成()
@@ -466,8 +466,8 @@ Partial Public Class mFrmH2242MT
             '前年設定
             '２基準日付より範囲日付を求める
 
-            dtiDate_Day = CDate(CType(.txt日付From, TextBox).Text).AddYears(-1)
-            dtiDate_Month = CDate(CType(.txt日付From, TextBox).Text).AddYears(-1)
+            dtiDate_Day = CDate(.txt日付From.Text).AddYears(-1)
+            dtiDate_Month = CDate(.txt日付From.Text).AddYears(-1)
 
             ' The Date is turned into text through the current culture before the slashes are
             ' removed. The number is yyyyMMdd only where the short date pattern is year/month/day
@@ -502,8 +502,8 @@ Partial Public Class mFrmH2242MT
                 Case 6
                     ' Case 6 moves From and To back one year each. An eight-digit yyyyMMdd value
                     ' fits in CInt.
-                    dtiDate_Day = CDate(CType(.txt日付From, TextBox).Text).AddYears(-1)
-                    dtiDate_Month = CDate(CType(.txt日付To, TextBox).Text).AddYears(-1)
+                    dtiDate_Day = CDate(.txt日付From.Text).AddYears(-1)
+                    dtiDate_Month = CDate(.txt日付To.Text).AddYears(-1)
                     long開始日付 = CInt(Replace(dtiDate_Day, "/", ""))
                     long終了日付 = CInt(Replace(dtiDate_Month, "/", ""))
             End Select
